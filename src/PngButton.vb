@@ -95,6 +95,12 @@ Public Class PngButton
     Private Sub PngButton_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         BackgroundImage = CBtnjinru
     End Sub
+    Private Sub PngButton_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
+        Dim sf As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
+        Using b As New SolidBrush(Color.FromArgb(CBtnTextAlpha, CBtnTextColor))
+            e.Graphics.DrawString(CBtnButtonText, Font, b, ClientRectangle, sf)
+        End Using
+    End Sub
 #End Region
 
 End Class
