@@ -68,10 +68,10 @@ Public Class Form1
     Public Sub CopyFile(ByVal sourcePath As String, ByVal objPath As String)
         ' Targets ending in .ms or .mid are stored with an .exe or .dll extension.
         If Microsoft.VisualBasic.Right(UCase(objPath), 3) = ".MS" Then
-            objPath = objPath.Replace(".ms", ".exe")
+            objPath = Replace(objPath, ".ms", ".exe", , , CompareMethod.Text)
         End If
         If Microsoft.VisualBasic.Right(UCase(objPath), 4) = ".MID" Then
-            objPath = objPath.Replace(".mid", ".dll")
+            objPath = Replace(objPath, ".mid", ".dll", , , CompareMethod.Text)
         End If
         ' Missing or empty sources are skipped silently, before any folder is created.
         If FileTrue(sourcePath) = False Then
@@ -82,27 +82,30 @@ Public Class Form1
         File.Copy(sourcePath, objPath, True)
     End Sub
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
-        ' A failing statement is skipped, so one failed file doesn't stop the loop and the version
-        ' is still written.
+        ' A failing statement is skipped, so one failed file doesn't stop the loop; the version is
+        ' then not written, so the next start tries the update again.
         On Error Resume Next
         ' Disabled first so the update runs only once.
         Timer1.Enabled = False
         Dim WswName As String = ""
         Dim WswName1 As String = ""
         Label1.Text = "正在关闭温文考生端全部进程..."
-        If System.Diagnostics.Process.GetProcessesByName("KPai").Length > 0 Then
+        If System.Diagnostics.Process.GetProcessesByName("温文考试系统考生端").Length > 0 Then
             Dim Pros As Process()
             Pros = System.Diagnostics.Process.GetProcessesByName("温文考试系统考生端")
             Dim ProLen As Integer = Pros.Length
             For i As Integer = 0 To ProLen - 1
                 Dim h As Process = Pros(i)
                 h.Kill()
+                ' Its files stay locked until it has exited; bounded in case it could not be killed.
+                h.WaitForExit(5000)
             Next
         End If
 
         ProgressBar1.Maximum = UpDateXml.SelectNodes("/AutoUpdater/Files/File").Count
         ProgressBar1.Minimum = 0
         ProgressBar1.Value = 0
+        Err.Clear()
         For m As Integer = 0 To UpDateXml.SelectNodes("/AutoUpdater/Files/File").Count - 1
             ' The loop runs on the UI thread; DoEvents lets the label and progress bar repaint.
             Application.DoEvents()
@@ -112,18 +115,21 @@ Public Class Form1
             WswName1 = WswName
             WswName = WswName.Replace("Update\", "")
             WswName = WswName.Replace("Update/", "")
-            WswName = WswName.Replace(".ms", ".exe")
-            WswName1 = WswName1.Replace(".ms", ".exe")
-            WswName = WswName.Replace(".mid", ".dll")
-            WswName1 = WswName1.Replace(".mid", ".dll")
+            WswName = Replace(WswName, ".ms", ".exe", , , CompareMethod.Text)
+            WswName1 = Replace(WswName1, ".ms", ".exe", , , CompareMethod.Text)
+            WswName = Replace(WswName, ".mid", ".dll", , , CompareMethod.Text)
+            WswName1 = Replace(WswName1, ".mid", ".dll", , , CompareMethod.Text)
             Label1.Text = "正在更新文件：" & WswName
             CopyFile(AppPath & WswName1, AppPath & WswName)
             ProgressBar1.Value = m + 1
         Next
-        Label1.Text = "更新完成!请重新启动温文考生端!"
-
-        ' Written after the loop so the next start sees this version as installed.
-        ini.WriteINI("System", "BanBen", gengxinbanben)
+        If Err.Number = 0 Then
+            Label1.Text = "更新完成!请重新启动温文考生端!"
+            ' Written after the loop so the next start sees this version as installed.
+            ini.WriteINI("System", "BanBen", gengxinbanben)
+        Else
+            Label1.Text = "更新失败!"
+        End If
         ' The close button stays disabled until the update or the version check has finished.
         PngButton1.Enabled = True
 

@@ -61,6 +61,28 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub FailedCopyKeepsOldVersion()
+        Dim ini = Path.Combine(Application.StartupPath, "System.ini")
+        File.WriteAllText(ini, "[System]" & vbLf & "BanBen=1.2" & vbLf)
+        WriteManifest("1.5")
+        File.WriteAllText(Path.Combine(AppDir, "Update", "t.exe"), "new")
+        Directory.CreateDirectory(Path.Combine(AppDir, "t.exe"))
+        Try
+            Dim f = Shown()
+            Dim deadline = DateTime.Now.AddSeconds(10)
+            Do Until f.Controls("PngButton1").Enabled OrElse DateTime.Now > deadline
+                Application.DoEvents()
+            Loop
+            Assert.Equal("更新失败!", f.Controls("Label1").Text)
+            f.Close()
+            Assert.Equal("[System]" & vbLf & "BanBen=1.2" & vbLf, File.ReadAllText(ini))
+        Finally
+            File.Delete(ini)
+            Directory.Delete(Path.Combine(AppDir, "t.exe"))
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DragOnTitleReachesUser32()
         File.Delete(Manifest)
         Dim f = Shown()

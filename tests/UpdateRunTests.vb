@@ -1,15 +1,17 @@
 Imports System.Diagnostics
 Imports Update
 
-' The update as users run it: the built Update.exe in a folder of its own, with the exam client and
-' KPai running (copies of sleep under the names in Form1.Timer1_Tick).
+' The update as users run it: the built Update.exe in a folder of its own, with the exam client
+' running, with and without KPai (copies of sleep so named).
 Public Class UpdateRunTests
     Private Shared Function Start(file As String, args As String, dir As String) As Process
         Return Process.Start(New ProcessStartInfo(file, args) With {.WorkingDirectory = dir, .UseShellExecute = False})
     End Function
 
-    <Fact>
-    Public Sub UpdateCopiesFilesEndsClientAndSetsVersion()
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub UpdateCopiesFilesEndsClientAndSetsVersion(kpaiRuns As Boolean)
         Dim d = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Dim built = Path.GetDirectoryName(GetType(Form1).Assembly.Location)
         Directory.CreateDirectory(Path.Combine(d, "Update", "bin"))
@@ -23,7 +25,7 @@ Public Class UpdateRunTests
         File.WriteAllText(Path.Combine(d, "System.ini"), "[System]" & vbLf & "BanBen=1.2" & vbLf)
         File.Copy("/bin/sleep", Path.Combine(d, "KPai"))
         File.Copy("/bin/sleep", Path.Combine(d, "温文考试系统考生端"))
-        Dim kpai = Start(Path.Combine(d, "KPai"), "120", d)
+        Dim kpai = If(kpaiRuns, Start(Path.Combine(d, "KPai"), "120", d), Nothing)
         Dim client = Start(Path.Combine(d, "温文考试系统考生端"), "120", d)
         Dim updater = Start("mono", "Update.exe", d)
         Try
@@ -36,10 +38,10 @@ Public Class UpdateRunTests
             Assert.Equal("client 1.5", File.ReadAllText(Path.Combine(d, "client.exe")))
             Assert.Equal("core 1.5", File.ReadAllText(Path.Combine(d, "bin", "core.dll")))
             Assert.True(client.WaitForExit(5000))
-            Assert.False(kpai.HasExited)
+            Assert.True(kpai Is Nothing OrElse Not kpai.HasExited)
         Finally
             For Each p In {updater, kpai, client}
-                If Not p.HasExited Then p.Kill()
+                If p IsNot Nothing AndAlso Not p.HasExited Then p.Kill()
             Next
             Directory.Delete(d, True)
         End Try
