@@ -6,6 +6,7 @@ Imports Update
 Public Class FormTests
     Private ReadOnly AppDir As String = Path.GetDirectoryName(GetType(Form1).Assembly.Location)
     Private ReadOnly Manifest As String = Path.Combine(AppDir, "Update", "UpFileList.xml")
+    Private ReadOnly Ini As String = Path.Combine(Application.StartupPath, "System.ini")
 
     Private Shared Sub Raise(c As Control, handler As String, e As EventArgs)
         GetType(Control).GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, {e})
@@ -21,6 +22,7 @@ Public Class FormTests
     Private Sub WriteManifest(version As String)
         Directory.CreateDirectory(Path.GetDirectoryName(Manifest))
         File.WriteAllText(Manifest, "<AutoUpdater><Version>" & version & "</Version><Files><File Name=""Update\t.ms"" /></Files></AutoUpdater>")
+        File.WriteAllText(Path.Combine(AppDir, "Update", "t.exe"), "new")
     End Sub
 
     <Fact>
@@ -44,28 +46,24 @@ Public Class FormTests
 
     <Fact>
     Public Sub UpToDateChangesNothing()
-        Dim ini = Path.Combine(Application.StartupPath, "System.ini")
-        File.WriteAllText(ini, "[System]" & vbLf & "BanBen=1.10" & vbLf)
+        File.WriteAllText(Ini, "[System]" & vbLf & "BanBen=1.10" & vbLf)
         WriteManifest("1.1")
-        File.WriteAllText(Path.Combine(AppDir, "Update", "t.exe"), "new")
         Try
             Dim f = Shown()
             Assert.Equal("已经是最新版本!", f.Controls("Label1").Text)
             Assert.True(f.Controls("PngButton1").Enabled)
             f.Close()
             Assert.False(File.Exists(Path.Combine(AppDir, "t.exe")))
-            Assert.Equal("[System]" & vbLf & "BanBen=1.10" & vbLf, File.ReadAllText(ini))
+            Assert.Equal("[System]" & vbLf & "BanBen=1.10" & vbLf, File.ReadAllText(Ini))
         Finally
-            File.Delete(ini)
+            File.Delete(Ini)
         End Try
     End Sub
 
     <Fact>
     Public Sub FailedCopyKeepsOldVersion()
-        Dim ini = Path.Combine(Application.StartupPath, "System.ini")
-        File.WriteAllText(ini, "[System]" & vbLf & "BanBen=1.2" & vbLf)
+        File.WriteAllText(Ini, "[System]" & vbLf & "BanBen=1.2" & vbLf)
         WriteManifest("1.5")
-        File.WriteAllText(Path.Combine(AppDir, "Update", "t.exe"), "new")
         Directory.CreateDirectory(Path.Combine(AppDir, "t.exe"))
         Try
             Dim f = Shown()
@@ -75,9 +73,9 @@ Public Class FormTests
             Loop
             Assert.Equal("更新失败!", f.Controls("Label1").Text)
             f.Close()
-            Assert.Equal("[System]" & vbLf & "BanBen=1.2" & vbLf, File.ReadAllText(ini))
+            Assert.Equal("[System]" & vbLf & "BanBen=1.2" & vbLf, File.ReadAllText(Ini))
         Finally
-            File.Delete(ini)
+            File.Delete(Ini)
             Directory.Delete(Path.Combine(AppDir, "t.exe"))
         End Try
     End Sub
