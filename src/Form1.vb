@@ -93,8 +93,7 @@ Public Class Form1
         If System.Diagnostics.Process.GetProcessesByName("温文考试系统考生端").Length > 0 Then
             Dim Pros As Process()
             Pros = System.Diagnostics.Process.GetProcessesByName("温文考试系统考生端")
-            Dim ProLen As Integer = Pros.Length
-            For i As Integer = 0 To ProLen - 1
+            For i As Integer = 0 To Pros.Length - 1
                 Dim h As Process = Pros(i)
                 h.Kill()
                 ' Its files stay locked until it has exited; bounded in case it could not be killed.
