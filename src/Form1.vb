@@ -87,8 +87,8 @@ Public Class Form1
         On Error Resume Next
         ' Disabled first so the update runs only once.
         Timer1.Enabled = False
-        Dim WswName As String = ""
-        Dim WswName1 As String = ""
+        Dim TargetName As String = ""
+        Dim SourceName As String = ""
         Label1.Text = "正在关闭温文考生端全部进程..."
         If System.Diagnostics.Process.GetProcessesByName("温文考试系统考生端").Length > 0 Then
             Dim Pros As Process()
@@ -110,16 +110,16 @@ Public Class Form1
             Application.DoEvents()
             ' The source keeps the Update prefix and the target drops it: "Update\bin\a.mid"
             ' copies AppPath\Update\bin\a.dll to AppPath\bin\a.dll.
-            WswName = UpDateXml.SelectNodes("/AutoUpdater/Files/File").Item(m).Attributes("Name").Value
-            WswName1 = WswName
-            WswName = WswName.Replace("Update\", "")
-            WswName = WswName.Replace("Update/", "")
-            WswName = Replace(WswName, ".ms", ".exe", , , CompareMethod.Text)
-            WswName1 = Replace(WswName1, ".ms", ".exe", , , CompareMethod.Text)
-            WswName = Replace(WswName, ".mid", ".dll", , , CompareMethod.Text)
-            WswName1 = Replace(WswName1, ".mid", ".dll", , , CompareMethod.Text)
-            Label1.Text = "正在更新文件：" & WswName
-            CopyFile(AppPath & WswName1, AppPath & WswName)
+            TargetName = UpDateXml.SelectNodes("/AutoUpdater/Files/File").Item(m).Attributes("Name").Value
+            SourceName = TargetName
+            TargetName = TargetName.Replace("Update\", "")
+            TargetName = TargetName.Replace("Update/", "")
+            TargetName = Replace(TargetName, ".ms", ".exe", , , CompareMethod.Text)
+            SourceName = Replace(SourceName, ".ms", ".exe", , , CompareMethod.Text)
+            TargetName = Replace(TargetName, ".mid", ".dll", , , CompareMethod.Text)
+            SourceName = Replace(SourceName, ".mid", ".dll", , , CompareMethod.Text)
+            Label1.Text = "正在更新文件：" & TargetName
+            CopyFile(AppPath & SourceName, AppPath & TargetName)
             ProgressBar1.Value = m + 1
         Next
         If Err.Number = 0 Then
