@@ -18,22 +18,19 @@ Public Class myini
         Dim p As New mypath
         FileName = p.Getinipath
     End Sub
-    Function GetINI(ByVal Section As String, ByVal AppName As String, ByVal lpDefault As String) As String
+    Function GetINI(ByVal Section As String, ByVal KeyName As String, ByVal lpDefault As String) As String
         Dim IniVal As String
         GetINI = ""
         IniVal = ""
         ' The API fills a 5000-char buffer and ends the value with Chr(0). Only the text before it
         ' is returned, so values over 4999 chars are cut.
         IniVal = Microsoft.VisualBasic.LSet(IniVal, INI_LONG)
-        Call GetPrivateProfileString(Section, AppName, lpDefault, _
+        Call GetPrivateProfileString(Section, KeyName, lpDefault, _
             IniVal, Len(IniVal), FileName)
         GetINI = Microsoft.VisualBasic.Left(IniVal, InStr(IniVal, Chr(0)) - 1)
     End Function
-    ''' <summary>
-    ''' lpDefault here is the value written, not a default.
-    ''' </summary>
-    Function WriteINI(ByVal Section As String, ByVal AppName As String, ByVal lpDefault As String) As Long
-        WriteINI = WritePrivateProfileString(Section, AppName, lpDefault, FileName)
+    Function WriteINI(ByVal Section As String, ByVal KeyName As String, ByVal lpString As String) As Long
+        WriteINI = WritePrivateProfileString(Section, KeyName, lpString, FileName)
     End Function 
 
 End Class
